@@ -146,6 +146,7 @@ Partial Class LoginForm
         '
         'LoginForm
         '
+        Me.ClientSize = New System.Drawing.Size(400, 184)
         Me.Controls.Add(Me.PictureBox1)
         Me.Controls.Add(Me.xlblUser)
         Me.Controls.Add(Me.xlblDatasource)

@@ -124,6 +124,41 @@ Friend Class LoginForm
         xbtnAccess.Visible = xcboDatabase.Text = "Access"
     End Sub
 
+    ''' <summary>
+    ''' Fills the manager's template for the chosen database with the typed values and opens it. On
+    ''' success the connection is stored under ConnectionID and the selections and recent lists are
+    ''' updated; any failure returns False and leaves the manager as it was.
+    ''' </summary>
+    Private Function ConnectToDatabase() As Boolean
+        Dim oConnection As New OleDbConnection()
+        Dim sConnectionString As String = Nothing
+        Select Case xcboDatabase.Text
+            Case "Access"
+                sConnectionString = LoginManager.cst_ACCESS_CONNECTION_STRING
+            Case "Oracle"
+                sConnectionString = LoginManager.cst_ORACLE_CONNECTION_STRING
+            Case "SQL Server", "MS SQL"
+                sConnectionString = LoginManager.cst_SQLSERVER_CONNECTION_STRING
+        End Select
+        Try
+            sConnectionString = sConnectionString.Replace("<DATASOURCE>", xcboDatasource.Text)
+            sConnectionString = sConnectionString.Replace("<USER>", xcboUser.Text)
+            sConnectionString = sConnectionString.Replace("<PASSWORD>", xtxtPassword.Text)
+            oConnection.ConnectionString = sConnectionString
+            oConnection.Open()
+
+            m_oLoginManager.Connection(m_sConnectionID) = oConnection
+            m_oLoginManager.SelectedDatasource = xcboDatasource.Text
+            m_oLoginManager.SelectedUser = xcboUser.Text
+            m_oLoginManager.SelectedDatabase = xcboDatabase.Text
+            SetUsers()
+            SetDatasources()
+            Return True
+        Catch
+            Return False
+        End Try
+    End Function
+
 #End Region
 
 #Region "Privát Változók"

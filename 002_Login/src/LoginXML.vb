@@ -162,6 +162,7 @@ Friend Class LoginXML
             .WriteEndElement()
             .Close()
         End With
+        Return True
     End Function
 
     Friend Function ReadXML() As Boolean
@@ -193,6 +194,7 @@ Friend Class LoginXML
         ' have been read from this file.
         m_oLoginManager.m_ssAvailableDatasources = m_sTempDatasources
         m_oLoginManager.m_ssAvailableUsers = m_sTempUsers
+        Return True
     End Function
 
 #End Region

@@ -172,6 +172,9 @@ Public Class ConnectionManager
         Dim mResult As DialogResult
         moLoginForm.Manager = Me
         mResult = moLoginForm.ShowDialog()
+        If mResult = DialogResult.Yes And WriteXmlAfterLogin Then
+            WriteXml()
+        End If
         Return mResult = DialogResult.Yes
     End Function
     ''' <summary>

@@ -108,7 +108,8 @@ Friend Class LoginXML
 
             .WriteStartElement("USERS")
             .WriteAttributeString("Selected", m_oManager.SelectedUser)
-            For mintCounter As Integer = 0 To m_oManager.AvailableUsers.Length - 1
+            ' At most MaxUsers entries, the first ones of the list.
+            For mintCounter As Integer = 0 To Math.Min(m_oManager.AvailableUsers.Length, m_oManager.ConnectionData.MaxUsers) - 1
                 .WriteElementString("USER", m_oManager.AvailableUsers(mintCounter))
             Next
             .WriteEndElement()
@@ -122,6 +123,7 @@ Friend Class LoginXML
             .WriteEndElement()
             .Close()
         End With
+        Return True
     End Function
     Friend Function ReadXML() As Boolean
         Dim moLoginXML As XmlTextReader
@@ -145,7 +147,7 @@ Friend Class LoginXML
         m_oManager.AvailableDatabases = m_sTempDatabases
         m_oManager.AvailableDatasources = m_sTempDatasources
         m_oManager.AvailableUsers = m_sTempUsers
-
+        Return True
     End Function
 End Class
 End Namespace

@@ -1,0 +1,54 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the modal dialogs that a call shows: a timer started before the call ticks inside
+''' ShowDialog and hands the last open form to the next step, one step a tick. Steps record what
+''' they see; the tests assert after the call. Forms still open well after the last step are
+''' closed, so a dialog that should have closed fails the test instead of hanging it.
+''' </summary>
+Friend Module Dialog
+
+    Friend Function Drive(Of T)(ByVal Show As Func(Of T), ByVal ParamArray Steps() As Action(Of Form)) As T
+        Dim nStep As Integer = 0
+        Using oTimer As New Timer()
+            oTimer.Interval = 100
+            AddHandler oTimer.Tick,
+                Sub()
+                    If Application.OpenForms.Count = 0 Then Return
+                    Dim oForm As Form = Application.OpenForms(Application.OpenForms.Count - 1)
+                    nStep += 1
+                    If nStep <= Steps.Length Then
+                        Steps(nStep - 1)(oForm)
+                    ElseIf nStep > Steps.Length + 30 Then
+                        oForm.Close()
+                    End If
+                End Sub
+            oTimer.Start()
+            Return Show()
+        End Using
+    End Function
+
+    Friend Function Find(Of TControl As Control)(ByVal oForm As Form, ByVal Name As String) As TControl
+        Return CType(oForm.Controls.Find(Name, True)(0), TControl)
+    End Function
+
+    ''' <summary>Types the values into the login dialog's boxes and clicks Connect.</summary>
+    Friend Function Connect(ByVal Datasource As String, ByVal User As String, ByVal Password As String, ByVal Database As String) As Action(Of Form)
+        Return Sub(oForm)
+                   Find(Of Control)(oForm, "xcboDatabase").Text = Database
+                   Find(Of Control)(oForm, "xcboDatasource").Text = Datasource
+                   Find(Of Control)(oForm, "xcboUser").Text = User
+                   Find(Of Control)(oForm, "xtxtPassword").Text = Password
+                   Find(Of Button)(oForm, "xbtnConnect").PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>A new folder with an empty file db.mdb, the Access data source.</summary>
+    Friend Function NewFolder() As String
+        Dim sFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(sFolder)
+        File.WriteAllText(Path.Combine(sFolder, "db.mdb"), "")
+        Return sFolder
+    End Function
+
+End Module
