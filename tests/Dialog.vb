@@ -18,7 +18,9 @@ Friend Module Dialog
                     Dim oForm As Form = Application.OpenForms(Application.OpenForms.Count - 1)
                     nStep += 1
                     If nStep <= Steps.Length Then
-                        Steps(nStep - 1)(oForm)
+                        ' Mono does not tick a timer again while its Tick runs, so a step that
+                        ' opens a further dialog runs after this Tick has returned.
+                        oForm.BeginInvoke(Steps(nStep - 1), oForm)
                     ElseIf nStep > Steps.Length + 30 Then
                         oForm.Close()
                     End If
@@ -41,6 +43,23 @@ Friend Module Dialog
                    Find(Of Control)(oForm, "xtxtPassword").Text = Password
                    Find(Of Button)(oForm, "xbtnConnect").PerformClick()
                End Sub
+    End Function
+
+    ''' <summary>
+    ''' Clicks the dialog's "..." button, then types the file name into the file dialog (a managed
+    ''' form under Mono, whose File name box has the focus) and clicks its Open button.
+    ''' </summary>
+    Friend Function Browse(ByVal FileName As String) As Action(Of Form)()
+        Return New Action(Of Form)() {
+            Sub(oForm) Find(Of Button)(oForm, "xbtnAccess").PerformClick(),
+            Sub(oFileDialog)
+                Dim oOpen As Button = Nothing
+                For Each oControl As Control In oFileDialog.Controls
+                    If TypeOf oControl Is ComboBox AndAlso oControl.Focused Then oControl.Text = FileName
+                    If oControl.Text = "Open" Then oOpen = CType(oControl, Button)
+                Next
+                oOpen.PerformClick()
+            End Sub}
     End Function
 
     ''' <summary>A new folder with an empty file db.mdb, the Access data source.</summary>
