@@ -107,17 +107,9 @@ Public Class ConnectionManagerTests
     Public Sub TheBrowseButtonShowsForAccessOnlyAndItsFileBecomesTheDataSource()
         Dim oManager As CM.ConnectionManager = NewManager("u1")
         Dim oVisible As New List(Of Boolean)
-        Dim oBrowse() As Action(Of Form) = Browse(m_sAccessFile)
 
         Assert.True(Drive(Function() oManager.Login(1),
-                          Sub(oForm)
-                              Dim oDatabase As ComboBox = Find(Of ComboBox)(oForm, "xcboDatabase")
-                              For Each sDatabase As String In New String() {"Oracle", "MS SQL", "Access"}
-                                  oDatabase.SelectedItem = sDatabase
-                                  oVisible.Add(Find(Of Button)(oForm, "xbtnAccess").Visible)
-                              Next
-                          End Sub,
-                          oBrowse(0), oBrowse(1),
+                          Browse(oVisible), ChooseFile(m_sAccessFile),
                           Sub(oForm) Find(Of Button)(oForm, "xbtnConnect").PerformClick()))
 
         Assert.Equal(New Boolean() {False, False, True}, oVisible)

@@ -46,20 +46,32 @@ Friend Module Dialog
     End Function
 
     ''' <summary>
-    ''' Clicks the dialog's "..." button, then types the file name into the file dialog (a managed
-    ''' form under Mono, whose File name box has the focus) and clicks its Open button.
+    ''' Selects Oracle, MS SQL and Access in turn, recording whether the "..." button shows, and
+    ''' clicks it.
     ''' </summary>
-    Friend Function Browse(ByVal FileName As String) As Action(Of Form)()
-        Return New Action(Of Form)() {
-            Sub(oForm) Find(Of Button)(oForm, "xbtnAccess").PerformClick(),
-            Sub(oFileDialog)
-                Dim oOpen As Button = Nothing
-                For Each oControl As Control In oFileDialog.Controls
-                    If TypeOf oControl Is ComboBox AndAlso oControl.Focused Then oControl.Text = FileName
-                    If oControl.Text = "Open" Then oOpen = CType(oControl, Button)
-                Next
-                oOpen.PerformClick()
-            End Sub}
+    Friend Function Browse(ByVal Visible As List(Of Boolean)) As Action(Of Form)
+        Return Sub(oForm)
+                   For Each sDatabase As String In New String() {"Oracle", "MS SQL", "Access"}
+                       Find(Of ComboBox)(oForm, "xcboDatabase").SelectedItem = sDatabase
+                       Visible.Add(Find(Of Button)(oForm, "xbtnAccess").Visible)
+                   Next
+                   Find(Of Button)(oForm, "xbtnAccess").PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>
+    ''' Types the file name into the file dialog (a managed form under Mono, whose File name box
+    ''' has the focus) and clicks its Open button.
+    ''' </summary>
+    Friend Function ChooseFile(ByVal FileName As String) As Action(Of Form)
+        Return Sub(oFileDialog)
+                   Dim oOpen As Button = Nothing
+                   For Each oControl As Control In oFileDialog.Controls
+                       If TypeOf oControl Is ComboBox AndAlso oControl.Focused Then oControl.Text = FileName
+                       If oControl.Text = "Open" Then oOpen = CType(oControl, Button)
+                   Next
+                   oOpen.PerformClick()
+               End Sub
     End Function
 
     ''' <summary>A new folder with an empty file db.mdb, the Access data source.</summary>

@@ -134,17 +134,9 @@ Public Class LoginManagerTests
         Dim oManager As New LoginManager(m_sXmlPath)
         Dim oVisible As New List(Of Boolean)
         Dim sDatasource As String = Nothing
-        Dim oBrowse() As Action(Of Form) = Browse(m_sAccessFile)
 
         Assert.True(Drive(Function() oManager.Login(),
-                          Sub(oForm)
-                              Dim oDatabase As ComboBox = Find(Of ComboBox)(oForm, "xcboDatabase")
-                              For Each sDatabase As String In New String() {"Oracle", "MS SQL", "Access"}
-                                  oDatabase.SelectedItem = sDatabase
-                                  oVisible.Add(Find(Of Button)(oForm, "xbtnAccess").Visible)
-                              Next
-                          End Sub,
-                          oBrowse(0), oBrowse(1),
+                          Browse(oVisible), ChooseFile(m_sAccessFile),
                           Sub(oForm)
                               sDatasource = Find(Of Control)(oForm, "xcboDatasource").Text
                               Find(Of Button)(oForm, "xbtnConnect").PerformClick()
