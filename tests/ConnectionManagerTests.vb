@@ -31,6 +31,15 @@ Public Class ConnectionManagerTests
         Assert.Equal("2 u1 ORCL Oracle", sShown)
         Assert.Null(oManager.Connection)
 
+        ' A database name outside the four known ones fails the attempt instead of throwing.
+        Dim oResult As DialogResult
+        Assert.False(Drive(Function() oManager.Login(),
+                           Sub(oForm)
+                               Connect(m_sAccessFile, "u1", "", "Sybase")(oForm)
+                               oResult = oForm.DialogResult
+                           End Sub))
+        Assert.Equal(DialogResult.No, oResult)
+
         Assert.True(Drive(Function() oManager.Login(), Connect(m_sAccessFile, "u1", "", "Access")))
         Assert.Contains(m_sAccessFile, oManager.Connection.ConnectionString)
     End Sub
@@ -62,7 +71,7 @@ Public Class ConnectionManagerTests
         Assert.True(Drive(Function() oManager.Login(1), Connect("ORCL", "scott", "tiger", "Oracle")))
         Assert.Equal("Provider=MSDAORA.1;Data Source=ORCL;User ID=scott;Password=tiger;Persist Security Info=False", oManager.Connection.ConnectionString)
         Assert.True(Drive(Function() oManager.Login(1), Connect("SRV", "sa", "pw", "SQL Server")))
-        Assert.Equal("Provider=SQLOLEDB.1;Data Source=SRV;Persist Security Info=False", oManager.Connection.ConnectionString)
+        Assert.Equal("Provider=SQLOLEDB.1;Data Source=SRV;User ID=sa;Password=pw;Persist Security Info=False", oManager.Connection.ConnectionString)
         Assert.True(Drive(Function() oManager.Login(1), Connect("SRV", "sa", "pw", "MS SQL")))
         Assert.Equal("MS SQL", oManager.SelectedDatabase)
     End Sub

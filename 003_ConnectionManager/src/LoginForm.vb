@@ -12,11 +12,7 @@ Friend Class LoginForm
     '' () Constansok
     Private Const cst_ACCESS_CONNECTION_STRING As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=<DATASOURCE>;Persist Security Info=False;Jet OLEDB:Database Password=<PASSWORD>"
     Private Const cst_ORACLE_CONNECTION_STRING As String = "Provider=MSDAORA.1;Data Source=<DATASOURCE>;User ID=<USER>;Password=<PASSWORD>;Persist Security Info=False"
-    ''' <summary>
-    ''' This string has no user or password placeholder, so only the data source replacement changes
-    ''' it.
-    ''' </summary>
-    Private Const cst_SQLSERVER_CONNECTION_STRING As String = "Provider=SQLOLEDB.1;Data Source=<DATASOURCE>;Persist Security Info=False"
+    Private Const cst_SQLSERVER_CONNECTION_STRING As String = "Provider=SQLOLEDB.1;Data Source=<DATASOURCE>;User ID=<USER>;Password=<PASSWORD>;Persist Security Info=False"
 #End Region '' Delarations
 
 #Region " Windows Form Designer generated code "
@@ -119,7 +115,7 @@ Friend Class LoginForm
 #Region "Database functions"
     ''' <summary>
     ''' The database text must be one of the four names below, each mapped to its OLE DB provider
-    ''' string.
+    ''' string; any other name fails the attempt.
     ''' </summary>
     Private Function ConnectToDatabase() As Boolean
         Dim moOleCon As New OleDbConnection()
@@ -133,13 +129,13 @@ Friend Class LoginForm
                 mstrConString = cst_SQLSERVER_CONNECTION_STRING
         End Select
 
-        mstrConString = mstrConString.Replace("<DATASOURCE>", xcboDatasource.Text)
-        mstrConString = mstrConString.Replace("<USER>", xcboUser.Text)
-        mstrConString = mstrConString.Replace("<PASSWORD>", xtxtPassword.Text)
-
         ' The manager's values are stored only after Open succeeds. On any failure the manager
         ' keeps its previous connection and selections, and the method returns False.
         Try
+            mstrConString = mstrConString.Replace("<DATASOURCE>", xcboDatasource.Text)
+            mstrConString = mstrConString.Replace("<USER>", xcboUser.Text)
+            mstrConString = mstrConString.Replace("<PASSWORD>", xtxtPassword.Text)
+
             moOleCon.ConnectionString = mstrConString
             moOleCon.Open()
 
@@ -151,6 +147,7 @@ Friend Class LoginForm
             SetDatasources()
             Return True
         Catch
+            moOleCon.Dispose()
             Return False
         End Try
     End Function
@@ -181,12 +178,12 @@ Friend Class LoginForm
         Dim moFileDialog As New OpenFileDialog()
         With moFileDialog
             .Filter = "Acces Fájlok (*.mdb)|*.mdb|All Files (*.*)|*.*"
-            .InitialDirectory = System.Windows.Forms.Application.ExecutablePath
+            .InitialDirectory = System.Windows.Forms.Application.StartupPath
             .FilterIndex = 0
-            .Dispose()
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Me.xcboDatasource.Text = .FileName
             End If
+            .Dispose()
         End With
     End Sub
 #End Region '' User code

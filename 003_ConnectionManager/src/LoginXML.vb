@@ -90,57 +90,67 @@ Friend Class LoginXML
         ' encoding, so the reader decodes the file the same way.
         mXmlTextWriter = New XmlTextWriter(m_oManager.XmlPath, System.Text.Encoding.GetEncoding("ISO-8859-2"))
         'XmlTextWriter objektum inicializálása
-        With mXmlTextWriter
-            .Formatting = Formatting.Indented
-            .Indentation = 4
-            .IndentChar = Chr(32)
-            .WriteStartDocument(False)             '' () XML Header
-            .WriteComment("  Login nevek és elérhető adatbázisok  ") '' () Megjegyzés
-            .WriteStartElement("LOGIN")            '' () XML Gyökércsomópont _
-            '' () nyirása
-            .WriteStartElement("DATASOURCES")
-            .WriteAttributeString("Selected", m_oManager.SelectedDatasource)
+        Try
+            With mXmlTextWriter
+                .Formatting = Formatting.Indented
+                .Indentation = 4
+                .IndentChar = Chr(32)
+                .WriteStartDocument(False)             '' () XML Header
+                .WriteComment("  Login nevek és elérhető adatbázisok  ") '' () Megjegyzés
+                .WriteStartElement("LOGIN")            '' () XML Gyökércsomópont _
+                '' () nyirása
+                .WriteStartElement("DATASOURCES")
+                .WriteAttributeString("Selected", m_oManager.SelectedDatasource)
 
-            For mintCounter As Integer = 0 To m_oManager.AvailableDatasources.Length - 1
-                .WriteElementString("DATASOURCE", m_oManager.AvailableDatasources(mintCounter))
-            Next
-            .WriteEndElement()
+                For mintCounter As Integer = 0 To m_oManager.AvailableDatasources.Length - 1
+                    .WriteElementString("DATASOURCE", m_oManager.AvailableDatasources(mintCounter))
+                Next
+                .WriteEndElement()
 
-            .WriteStartElement("USERS")
-            .WriteAttributeString("Selected", m_oManager.SelectedUser)
-            ' At most MaxUsers entries, the first ones of the list.
-            For mintCounter As Integer = 0 To Math.Min(m_oManager.AvailableUsers.Length, m_oManager.ConnectionData.MaxUsers) - 1
-                .WriteElementString("USER", m_oManager.AvailableUsers(mintCounter))
-            Next
-            .WriteEndElement()
+                .WriteStartElement("USERS")
+                .WriteAttributeString("Selected", m_oManager.SelectedUser)
+                ' At most MaxUsers entries, the first ones of the list.
+                For mintCounter As Integer = 0 To Math.Min(m_oManager.AvailableUsers.Length, m_oManager.ConnectionData.MaxUsers) - 1
+                    .WriteElementString("USER", m_oManager.AvailableUsers(mintCounter))
+                Next
+                .WriteEndElement()
 
-            .WriteStartElement("DATABASES")
-            .WriteAttributeString("Selected", m_oManager.SelectedDatabase)
-            For mintCounter As Integer = 0 To m_oManager.AvailableDatabases.Length - 1
-                .WriteElementString("DATABASE", m_oManager.AvailableDatabases(mintCounter))
-            Next
-            .WriteEndElement()
-            .WriteEndElement()
-            .Close()
-        End With
+                .WriteStartElement("DATABASES")
+                .WriteAttributeString("Selected", m_oManager.SelectedDatabase)
+                For mintCounter As Integer = 0 To m_oManager.AvailableDatabases.Length - 1
+                    .WriteElementString("DATABASE", m_oManager.AvailableDatabases(mintCounter))
+                Next
+                .WriteEndElement()
+                .WriteEndElement()
+            End With
+        Finally
+            mXmlTextWriter.Close()
+        End Try
         Return True
     End Function
     Friend Function ReadXML() As Boolean
         Dim moLoginXML As XmlTextReader
         Dim mstrPath As String = m_oManager.XmlPath
 
+        ' A second read on the same instance starts from empty lists.
+        m_sTempDatasources = Nothing
+        m_sTempDatabases = Nothing
+        m_sTempUsers = Nothing
         moLoginXML = New XmlTextReader(mstrPath)
         ' With no resolver, external DTDs or entities referenced by the file are not fetched.
         moLoginXML.XmlResolver = Nothing
-        With moLoginXML
-            Do While .Read
-                ExtractXMLNode(moLoginXML)
-                Do While .MoveToNextAttribute
+        Try
+            With moLoginXML
+                Do While .Read
                     ExtractXMLNode(moLoginXML)
+                    Do While .MoveToNextAttribute
+                        ExtractXMLNode(moLoginXML)
+                    Loop
                 Loop
-            Loop
-        End With
-        moLoginXML.Close()
+            End With
+        Finally
+            moLoginXML.Close()
+        End Try
 
         ' The lists are replaced only after the whole file is read. The Selected values were
         ' already set during parsing.

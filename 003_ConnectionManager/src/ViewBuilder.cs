@@ -151,9 +151,8 @@ namespace ConnectionManager
             string[] numArray = new string[size];
             for (int i = 0; i < size; i++)
             {
-                // The argument is already a string, so "{0:00}" does not pad it; single digits
-                // come out as "0" to "9", not "00" to "09".
-                numArray[i] = string.Format("{0:00}", (from + i * inc).ToString());
+                // "{0:00}" pads the number to two digits, so 5 comes out as "05".
+                numArray[i] = string.Format("{0:00}", from + i * inc);
             }
             return numArray;
         }
