@@ -44,11 +44,11 @@ Public Class LoginManagerTests
         Assert.Equal("Provider=MSDAORA.1;Data Source=ORCL;User ID=scott;Password=tiger;Persist Security Info=False", oManager.Connection("DEFAULT").ConnectionString)
 
         Assert.True(Drive(Function() oManager.Login(2), Connect("SRV", "sa", "pw", "SQL Server")))
-        Assert.Equal("Provider=SQLOLEDB.1;Data Source=SRV;Persist Security Info=False", oManager.Connection("DEFAULT").ConnectionString)
+        Assert.Equal("Provider=SQLOLEDB.1;Data Source=SRV;User ID=sa;Password=pw;Persist Security Info=False", oManager.Connection("DEFAULT").ConnectionString)
         Assert.Equal(2, oManager.Retry)
 
         Assert.True(Drive(Function() oManager.Login(False, 1, "SQL"), Connect("SRV2", "sa", "pw", "MS SQL")))
-        Assert.Equal("Provider=SQLOLEDB.1;Data Source=SRV2;Persist Security Info=False", oManager.Connection("SQL").ConnectionString)
+        Assert.Equal("Provider=SQLOLEDB.1;Data Source=SRV2;User ID=sa;Password=pw;Persist Security Info=False", oManager.Connection("SQL").ConnectionString)
         Assert.Equal("MS SQL", oManager.SelectedDatabase)
         Assert.False(oManager.WriteXmlAfterLogin)
     End Sub

@@ -155,6 +155,7 @@ Friend Class LoginForm
             SetDatasources()
             Return True
         Catch
+            oConnection.Dispose()
             Return False
         End Try
     End Function
@@ -189,11 +190,11 @@ Friend Class LoginForm
     Private Sub xbtnAccess_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles xbtnAccess.Click
         With New OpenFileDialog
             .Filter = "Acces Fájlok (*.mdb)|*.mdb|All Files (*.*)|*.*"
-            .InitialDirectory = Application.ExecutablePath
+            .InitialDirectory = Application.StartupPath
             .FilterIndex = 0
-            .Dispose()
             ' The chosen file path becomes the data source text.
             If .ShowDialog = Windows.Forms.DialogResult.OK Then xcboDatasource.Text = .FileName
+            .Dispose()
         End With
     End Sub
 

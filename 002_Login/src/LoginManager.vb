@@ -8,15 +8,14 @@ Public Class LoginManager
 #Region "  Constant(s)...  "
 
     ''' <summary>
-    ''' The angle-bracket tokens are placeholders. The SQL Server template has none for user or
-    ''' password.
+    ''' The angle-bracket tokens are placeholders.
     ''' </summary>
     Friend Const cst_ACCESS_CONNECTION_STRING As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=<DATASOURCE>;Persist Security Info=False;" & _
                                                           "Jet OLEDB:Database Password=<PASSWORD>"
 
     Friend Const cst_ORACLE_CONNECTION_STRING As String = "Provider=MSDAORA.1;Data Source=<DATASOURCE>;User ID=<USER>;Password=<PASSWORD>;Persist Security Info=False"
 
-    Friend Const cst_SQLSERVER_CONNECTION_STRING As String = "Provider=SQLOLEDB.1;Data Source=<DATASOURCE>;Persist Security Info=False"
+    Friend Const cst_SQLSERVER_CONNECTION_STRING As String = "Provider=SQLOLEDB.1;Data Source=<DATASOURCE>;User ID=<USER>;Password=<PASSWORD>;Persist Security Info=False"
 
 #End Region
 #Region "  Variable(s)...  "
@@ -106,6 +105,7 @@ Public Class LoginManager
         oLoginForm.ConnectionID = ConnectionID
 
         oResult = oLoginForm.ShowDialog()
+        oLoginForm.Dispose()
         ' Settings are saved only after a Yes result and only when WriteXmlAfterLogin is True.
         ' Any other result returns False without saving.
         If oResult = DialogResult.Yes And Me.WriteXmlAfterLogin Then Me.WriteXml()

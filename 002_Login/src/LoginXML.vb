@@ -123,45 +123,48 @@ Friend Class LoginXML
         ' Creates or overwrites the file at XmlPath. Element and attribute names must match
         ' the ones ExtractXMLNode looks for, or those values are lost on the next read.
         oXmlWriter = New XmlTextWriter(m_oLoginManager.XmlPath, System.Text.Encoding.GetEncoding("ISO-8859-2"))
-        With oXmlWriter
-            .Formatting = Formatting.Indented
-            .Indentation = 4
-            .IndentChar = " "c
-            .WriteStartDocument(False)
-            .WriteComment("   Store login data  ")
-            .WriteStartElement("LOGIN")
-            ' Booleans and integers go through VB string conversion, giving "True"/"False" and
-            ' plain digits that Boolean.Parse and Integer.Parse read back.
-            .WriteAttributeString("retry", m_oLoginManager.Retry)
-            .WriteAttributeString("writexmlafterlogin", m_oLoginManager.WriteXmlAfterLogin)
-            .WriteStartElement("DATASOURCES")
-            .WriteAttributeString("selected", m_oLoginManager.SelectedDatasource)
-            .WriteAttributeString("readonly", m_oLoginManager.ReadonlyDatasources)
-            .WriteAttributeString("maxdata", m_oLoginManager.MaxDatasources)
-            ' AvailableDatasources, AvailableUsers and AvailableDatabases must each be
-            ' non-Nothing here, because Length is read without a check.
-            For i As Integer = 0 To m_oLoginManager.AvailableDatasources.Length - 1
-                .WriteElementString("DATASOURCE", m_oLoginManager.AvailableDatasources(i))
-            Next
-            .WriteEndElement()
-            .WriteStartElement("USERS")
-            .WriteAttributeString("selected", m_oLoginManager.SelectedUser)
-            .WriteAttributeString("readonly", m_oLoginManager.ReadonlyUsers)
-            .WriteAttributeString("maxdata", m_oLoginManager.MaxUsers)
-            For i As Integer = 0 To m_oLoginManager.AvailableUsers.Length - 1
-                .WriteElementString("USER", m_oLoginManager.AvailableUsers(i))
-            Next
-            .WriteEndElement()
-            .WriteStartElement("DATABASES")
-            .WriteAttributeString("selected", m_oLoginManager.SelectedDatabase)
-            For i As Integer = 0 To m_oLoginManager.AvailableDatabases.Length - 1
-                .WriteElementString("DATABASE", m_oLoginManager.AvailableDatabases(i))
-            Next
-            .WriteEndElement()
-            ' Closes LOGIN, the root element.
-            .WriteEndElement()
-            .Close()
-        End With
+        Try
+            With oXmlWriter
+                .Formatting = Formatting.Indented
+                .Indentation = 4
+                .IndentChar = " "c
+                .WriteStartDocument(False)
+                .WriteComment("   Store login data  ")
+                .WriteStartElement("LOGIN")
+                ' Booleans and integers go through VB string conversion, giving "True"/"False" and
+                ' plain digits that Boolean.Parse and Integer.Parse read back.
+                .WriteAttributeString("retry", m_oLoginManager.Retry)
+                .WriteAttributeString("writexmlafterlogin", m_oLoginManager.WriteXmlAfterLogin)
+                .WriteStartElement("DATASOURCES")
+                .WriteAttributeString("selected", m_oLoginManager.SelectedDatasource)
+                .WriteAttributeString("readonly", m_oLoginManager.ReadonlyDatasources)
+                .WriteAttributeString("maxdata", m_oLoginManager.MaxDatasources)
+                ' AvailableDatasources, AvailableUsers and AvailableDatabases must each be
+                ' non-Nothing here, because Length is read without a check.
+                For i As Integer = 0 To m_oLoginManager.AvailableDatasources.Length - 1
+                    .WriteElementString("DATASOURCE", m_oLoginManager.AvailableDatasources(i))
+                Next
+                .WriteEndElement()
+                .WriteStartElement("USERS")
+                .WriteAttributeString("selected", m_oLoginManager.SelectedUser)
+                .WriteAttributeString("readonly", m_oLoginManager.ReadonlyUsers)
+                .WriteAttributeString("maxdata", m_oLoginManager.MaxUsers)
+                For i As Integer = 0 To m_oLoginManager.AvailableUsers.Length - 1
+                    .WriteElementString("USER", m_oLoginManager.AvailableUsers(i))
+                Next
+                .WriteEndElement()
+                .WriteStartElement("DATABASES")
+                .WriteAttributeString("selected", m_oLoginManager.SelectedDatabase)
+                For i As Integer = 0 To m_oLoginManager.AvailableDatabases.Length - 1
+                    .WriteElementString("DATABASE", m_oLoginManager.AvailableDatabases(i))
+                Next
+                .WriteEndElement()
+                ' Closes LOGIN, the root element.
+                .WriteEndElement()
+            End With
+        Finally
+            oXmlWriter.Close()
+        End Try
         Return True
     End Function
 
@@ -173,18 +176,25 @@ Friend Class LoginXML
         ' Without the file nothing is read and the manager keeps its current values.
         If Not oFileInfo.Exists Then Return False
 
+        ' A second read on the same instance starts from empty lists.
+        m_sTempDatasources = Nothing
+        m_sTempDatabases = Nothing
+        m_sTempUsers = Nothing
         oXmlReader = New XmlTextReader(sPath)
-        With oXmlReader
-            ' No external resources such as DTDs are fetched while reading.
-            .XmlResolver = Nothing
-            While .Read
-                ExtractXMLNode(oXmlReader)
-                While .MoveToNextAttribute
+        Try
+            With oXmlReader
+                ' No external resources such as DTDs are fetched while reading.
+                .XmlResolver = Nothing
+                While .Read
                     ExtractXMLNode(oXmlReader)
+                    While .MoveToNextAttribute
+                        ExtractXMLNode(oXmlReader)
+                    End While
                 End While
-            End While
-        End With
-        oXmlReader.Close()
+            End With
+        Finally
+            oXmlReader.Close()
+        End Try
 
         ' A list with no elements in the file stays Nothing and replaces the manager's list,
         ' including the default database names.

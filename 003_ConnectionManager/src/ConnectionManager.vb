@@ -141,6 +141,7 @@ Public Class ConnectionManager
         moLoginForm = New LoginForm()
         moLoginForm.Manager = Me
         mResult = moLoginForm.ShowDialog()
+        moLoginForm.Dispose()
         Return mResult = DialogResult.Yes
     End Function
     ''' <summary>
@@ -152,6 +153,7 @@ Public Class ConnectionManager
         Dim mResult As DialogResult
         moLoginForm.Manager = Me
         mResult = moLoginForm.ShowDialog()
+        moLoginForm.Dispose()
         If mResult = DialogResult.Yes And WriteXmlAfterLogin Then
             WriteXml()
         End If
@@ -165,6 +167,7 @@ Public Class ConnectionManager
         Dim mResult As DialogResult
         moLoginForm.Manager = Me
         mResult = moLoginForm.ShowDialog()
+        moLoginForm.Dispose()
         Return mResult = DialogResult.Yes
     End Function
     Public Function Login(ByVal WriteXmlAfterLogin As Boolean, ByVal Retry As Integer) As Boolean
@@ -172,6 +175,7 @@ Public Class ConnectionManager
         Dim mResult As DialogResult
         moLoginForm.Manager = Me
         mResult = moLoginForm.ShowDialog()
+        moLoginForm.Dispose()
         If mResult = DialogResult.Yes And WriteXmlAfterLogin Then
             WriteXml()
         End If
