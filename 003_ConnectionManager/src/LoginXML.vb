@@ -129,27 +129,27 @@ Friend Class LoginXML
         Return True
     End Function
     Friend Function ReadXML() As Boolean
-        Dim moLoginXML As XmlTextReader
+        Dim mXmlTextReader As XmlTextReader
         Dim mstrPath As String = m_oManager.XmlPath
 
         ' A second read on the same instance starts from empty lists.
         m_sTempDatasources = Nothing
         m_sTempDatabases = Nothing
         m_sTempUsers = Nothing
-        moLoginXML = New XmlTextReader(mstrPath)
+        mXmlTextReader = New XmlTextReader(mstrPath)
         ' With no resolver, external DTDs or entities referenced by the file are not fetched.
-        moLoginXML.XmlResolver = Nothing
+        mXmlTextReader.XmlResolver = Nothing
         Try
-            With moLoginXML
+            With mXmlTextReader
                 Do While .Read
-                    ExtractXMLNode(moLoginXML)
+                    ExtractXMLNode(mXmlTextReader)
                     Do While .MoveToNextAttribute
-                        ExtractXMLNode(moLoginXML)
+                        ExtractXMLNode(mXmlTextReader)
                     Loop
                 Loop
             End With
         Finally
-            moLoginXML.Close()
+            mXmlTextReader.Close()
         End Try
 
         ' The lists are replaced only after the whole file is read. The Selected values were
