@@ -39,7 +39,7 @@ Friend Class LoginForm
     End Property
 
     '' () Event handlers
-    Private Sub Connecting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub LoginForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         PrepareLogon()
     End Sub
 
